@@ -918,13 +918,97 @@ Public Class frmMain
         Next
 
         ' The background loop restarts once, after fright has ended on every ghost.
-        ' flgBackgroundPlaying then stays set until NextLevel clears it.
+        ' flgBackgroundPlaying then stays set until NextLevel or a power pill in MovePacman
+        ' clears it.
         If flgNoGhostScared And Not flgBackgroundPlaying Then
             If Me.Audio.SoundOn And Me.Audio.BackgroundOn Then
                 Me.Speaker3.stopSounds()
                 Me.Speaker2.playSound(Me.sfxPacBackground)
             End If
             flgBackgroundPlaying = True
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Moves the player by one tick. The held direction flag is the wanted direction. The reverse
+    ''' is taken at once; any other turn waits for a cell centre (Offset 0) with that exit open.
+    ''' At a centre the player keeps its heading while that is open and stops when it is not.
+    ''' Arriving at a centre eats its dot or power pill.
+    ''' </summary>
+    Public Sub MovePacman()
+        Dim wanted As Int32 = -1
+        Dim exits(3) As Boolean
+
+        Me.Sprite(0).OldX = Me.Pacman.PosX - 16
+        Me.Sprite(0).OldY = Me.Pacman.PosY - 16
+        flgHold = False
+
+        If flgUp Then wanted = 0
+        If flgDown Then wanted = 1
+        If flgLeft Then wanted = 2
+        If flgRight Then wanted = 3
+
+        If Me.Pacman.Offset = 0 Then
+            X = Me.Pacman.PosX \ 16
+            Y = Me.Pacman.PosY \ 16
+            ' exits is indexed by direction code.
+            exits(0) = Me.Maze(X, Y).CanUp
+            exits(1) = Me.Maze(X, Y).CanDown
+            exits(2) = Me.Maze(X, Y).CanLeft
+            exits(3) = Me.Maze(X, Y).CanRight
+            If wanted >= 0 Then
+                If exits(wanted) Then Me.Pacman.Direction = wanted
+            End If
+            If Not exits(Me.Pacman.Direction) Then flgHold = True
+        ElseIf wanted >= 0 Then
+            If wanted = Me.Rev(Me.Pacman.Direction) Then Me.Pacman.Direction = wanted
+        End If
+
+        ' The same step and side-tunnel wrap as a ghost in MoveGhosts.
+        If flgHold = False Then
+            Me.Pacman.PosX = Me.Pacman.PosX + Me.XD(Me.Pacman.Direction) * Me.Pacman.Speed
+            Me.Pacman.PosY = Me.Pacman.PosY + Me.YD(Me.Pacman.Direction) * Me.Pacman.Speed
+            Me.Pacman.Offset = (Me.Pacman.Offset + Me.OffsetDir(Me.Pacman.Direction) * Me.Pacman.Speed + 16) Mod 16
+            If Me.Pacman.PosX > 416 Then Me.Pacman.PosX = Me.Pacman.PosX - 416
+            If Me.Pacman.PosX < 16 Then Me.Pacman.PosX = Me.Pacman.PosX + 416
+        End If
+
+        Me.Sprite(0).NewX = Me.Pacman.PosX - 16
+        Me.Sprite(0).NewY = Me.Pacman.PosY - 16
+
+        ' Dots and power pills are eaten at cell centres. Both count toward the 244 of a level.
+        If Me.Pacman.Offset = 0 Then
+            X = Me.Pacman.PosX \ 16
+            Y = Me.Pacman.PosY \ 16
+            Select Case Me.Maze(X, Y).Content
+                Case 1
+                    Me.Maze(X, Y).Content = 0
+                    Me.DotsEaten = Me.DotsEaten + 1
+                    Me.AddScore(10)
+                    If Me.Audio.SoundOn Then
+                        Me.Speaker1.playSound(Me.sfxEatPill)
+                    End If
+                    Me.DrawBackground()
+                Case 2
+                    Me.Maze(X, Y).Content = 0
+                    Me.DotsEaten = Me.DotsEaten + 1
+                    Me.AddScore(50)
+                    ' 200 ticks of fright, the last 60 of them blinking (see MoveGhosts).
+                    Dim g As Int32
+                    For g = 1 To 4
+                        If Not Me.Ghost(g).Eaten Then Me.Ghost(g).ScaredTime = 200
+                    Next
+                    ' CheckCollisions scores the ghosts eaten from here on as 1st to 4th.
+                    Me.Pacman.GhostsEaten = 0
+                    ' The fright loop replaces the background loop. MoveGhosts restarts the
+                    ' background once fright is over.
+                    If Me.Audio.SoundOn And Me.Audio.BackgroundOn Then
+                        Me.Speaker2.stopSounds()
+                        Me.Speaker3.playSound(Me.sfxGhostsCanBeEaten)
+                    End If
+                    flgBackgroundPlaying = False
+                    Me.DrawBackground()
+            End Select
         End If
     End Sub
 
@@ -2738,8 +2822,8 @@ Public Class frmMain
 
     ''' <summary>
     ''' Opens three speakers at 22,050 Hz and 16 bits, and loads mono WAV files from the application
-    ''' folder. In this code Speaker1 plays one-shot effects and Speaker2 the background loop.
-    ''' Speaker3 is only stopped, suspended and resumed. Any exception shows its message and skips
+    ''' folder. In this code Speaker1 plays one-shot effects, Speaker2 the background loop and
+    ''' Speaker3 the fright loop that MovePacman starts. Any exception shows its message and skips
     ''' every later step in the Try.
     ''' </summary>
     Private Sub Initialise_Sounds()
