@@ -715,26 +715,26 @@ Public Class frmMain
                     End If
 
                     ' Ghosts 2, 3 and 4 aim ahead of the player once they are more than 2, 3 or 4
-                    ' cells away (Manhattan distance). The target is shifted by XD of the player's
-                    ' direction times 4, 8 or 12.
+                    ' cells away (Manhattan distance). The target is shifted by XD and YD of the
+                    ' player's direction times 4, 8 or 12.
                     If g = 2 Then
                         If Math.Abs(Me.TargetX - X) + Math.Abs(Me.TargetY - Y) > 2 Then
                             Me.TargetX = Me.TargetX + Me.XD(Me.Pacman.Direction) * 4
-                            Me.TargetY = Me.TargetY + Me.XD(Me.Pacman.Direction) * 4
+                            Me.TargetY = Me.TargetY + Me.YD(Me.Pacman.Direction) * 4
                         End If
                     End If
 
                     If g = 3 Then
                         If Math.Abs(Me.TargetX - X) + Math.Abs(Me.TargetY - Y) > 3 Then
                             Me.TargetX = Me.TargetX + Me.XD(Me.Pacman.Direction) * 8
-                            Me.TargetY = Me.TargetY + Me.XD(Me.Pacman.Direction) * 8
+                            Me.TargetY = Me.TargetY + Me.YD(Me.Pacman.Direction) * 8
                         End If
                     End If
 
                     If g = 4 Then
                         If Math.Abs(Me.TargetX - X) + Math.Abs(Me.TargetY - Y) > 4 Then
                             Me.TargetX = Me.TargetX + Me.XD(Me.Pacman.Direction) * 12
-                            Me.TargetY = Me.TargetY + Me.XD(Me.Pacman.Direction) * 12
+                            Me.TargetY = Me.TargetY + Me.YD(Me.Pacman.Direction) * 12
                         End If
                     End If
 
@@ -1190,8 +1190,8 @@ Public Class frmMain
                 rows(0) = "WWWWWWWWWWWWWWWWWWWWWWWWWWWW"
                 rows(1) = "  ...........WW...........  "
                 rows(2) = "WWW.WW.WW.WW.WW.WW.WW.WW.WWW"
-                rows(3) = "WWWoWW.WW WW.WW.WW WW.WWoWWW"
-                rows(4) = "WWW.WW.WW WW.WW.WW WW.WW.WWW"
+                rows(3) = "WWWoWW.WW.WW.WW.WW.WW.WWoWWW"
+                rows(4) = "WWW.WW.WW.WW.WW.WW.WW.WW.WWW"
                 rows(5) = "W..........................W"
                 rows(6) = "W.WWWW.WW.WWWWWWWW.WW.WWWW.W"
                 rows(7) = "W.WWWW.WW.WWWWWWWW.WW.WWWW.W"
@@ -1967,12 +1967,11 @@ Public Class frmMain
         Me.Sprite(0).Visible = False
         Me.Pacman.DotCount = 0
         Me.Pacman.Level = Me.Pacman.Level + 1
+        If Me.Pacman.Level > 8 Then Me.Pacman.Level = 8
 
         Me.ShowLevel()
 
         Me.Pacman.NewLevel = True
-
-        If Me.Pacman.Level > 8 Then Me.Pacman.Level = 8
 
         ' Lets the background loop start again for the new level.
         flgBackgroundPlaying = False
