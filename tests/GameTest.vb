@@ -77,14 +77,19 @@ Public MustInherit Class GameTest
 
     ''' <summary>
     ''' Runs an action that opens modal message boxes, closes each one as it opens and returns
-    ''' their captions.
+    ''' their captions. While a box is open the form is told it lost focus, as a window manager
+    ''' would tell it.
     ''' </summary>
     Protected Function Boxes(ByVal action As Action) As List(Of String)
         Dim captions As New List(Of String)
         Dim closer As New Timer With {.Interval = 200}
         AddHandler closer.Tick, Sub()
                                     For Each box As Form In Application.OpenForms.Cast(Of Form).ToList()
-                                        If box IsNot Me.Form Then captions.Add(box.Text) : box.Close()
+                                        If box IsNot Me.Form Then
+                                            Me.Handler("frmMain_Deactivate")
+                                            captions.Add(box.Text)
+                                            box.Close()
+                                        End If
                                     Next
                                 End Sub
         closer.Start()

@@ -36,4 +36,22 @@ Public Class LevelTests
         Next
     End Sub
 
+    <Fact>
+    Public Sub EatingThe244thDotEndsTheLevelOnTheNextTick()
+        Me.Start()
+        Me.NewGame()
+        Me.Form.DotsEaten = 244
+        Me.Speakers()
+
+        Me.Handler("timField_Tick")
+
+        Assert.Equal(2, Me.Form.Pacman.Level)
+        Assert.Equal(1000, Me.Form.Pacman.Score)
+        Assert.Equal(0, Me.Form.DotsEaten)
+        Assert.True(Me.Form.picLevel2.Visible)
+        Assert.False(Me.Form.picLevel3.Visible)
+        Assert.Equal(40, Me.Form.timField.Interval)
+        Assert.Contains("play nextlevel.wav", Me.Speakers())
+    End Sub
+
 End Class
