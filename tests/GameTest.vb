@@ -51,15 +51,10 @@ Public MustInherit Class GameTest
     End Sub
 
     ''' <summary>
-    ''' Calls one of frmMain's own methods or event handlers; handlers get (form, EventArgs.Empty).
+    ''' Calls one of frmMain's own event handlers with (form, EventArgs.Empty).
     ''' </summary>
     Protected Sub Handler(ByVal name As String)
-        Dim method As MethodInfo = GetType(frmMain).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic Or BindingFlags.Public)
-        If method.GetParameters().Length = 0 Then
-            method.Invoke(Me.Form, Nothing)
-        Else
-            method.Invoke(Me.Form, New Object() {Me.Form, EventArgs.Empty})
-        End If
+        GetType(frmMain).GetMethod(name, BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Me.Form, New Object() {Me.Form, EventArgs.Empty})
     End Sub
 
     Protected Sub Key(ByVal code As Keys)
