@@ -44,12 +44,11 @@ Public Class Sound
 
     Friend FileName As String
     Friend Looping As Boolean
-    Private Data As Byte()
 
     Public Sub load(ByVal path As String, ByVal channels As UInt32)
         If path.StartsWith("file:") Then path = path.Substring(5)
-        Me.Data = IO.File.ReadAllBytes(path)
-        If Me.Data.Length < 12 OrElse Text.Encoding.ASCII.GetString(Me.Data, 0, 4) <> "RIFF" OrElse Text.Encoding.ASCII.GetString(Me.Data, 8, 4) <> "WAVE" Then
+        Dim data As Byte() = IO.File.ReadAllBytes(path)
+        If data.Length < 12 OrElse Text.Encoding.ASCII.GetString(data, 0, 4) <> "RIFF" OrElse Text.Encoding.ASCII.GetString(data, 8, 4) <> "WAVE" Then
             Throw New IO.InvalidDataException(path & " is not a WAV file")
         End If
         Me.FileName = IO.Path.GetFileName(path)
