@@ -2657,7 +2657,7 @@ Public Class frmMain
         If Me.flgFruitVisible Then
             If Me.Display.Landscape Then
                 Me.gField.DrawImage(Me.bmpFruit, 79, 100)
-                If (Me.Sprite(0).NewX * 0.46 + 2 + 12) > 97 AndAlso (Me.Sprite(0).NewX * 0.46 + 2) < 108 AndAlso (Me.Sprite(0).NewY * 0.46 + 2 + 12) > 124 AndAlso (Me.Sprite(0).NewY * 0.46 + 2) < 135 Then
+                If (Me.Sprite(0).NewX * 0.373 + 1 + 12) > 79 AndAlso (Me.Sprite(0).NewX * 0.373 + 1) < 90 AndAlso (Me.Sprite(0).NewY * 0.373 + 1 + 12) > 100 AndAlso (Me.Sprite(0).NewY * 0.373 + 1) < 111 Then
                     Me.EatFruit()
                 End If
             Else

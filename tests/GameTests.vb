@@ -70,7 +70,8 @@ Public Class GameTests
             Assert.Equal(tick = 601, Me.Field("flgFruitVisible"))
         Next
 
-        ' Under the house, where the fruit is drawn.
+        ' Under the house, at the right edge of the fruit as drawn on Xvfb's landscape screen.
+        Me.Form.Pacman.PosX = 250
         Me.Form.Pacman.PosY = 280
         Me.Speakers()
         Me.Handler("timField_Tick")
