@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 2, 6, 7 and 8: a new game, losing lives, the bonus fruit and the extra life.
+''' A new game, losing lives, the bonus fruit and the extra life.
 ''' </summary>
 Public Class GameTests
     Inherits GameTest

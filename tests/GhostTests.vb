@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 5: the ghosts chase the player and can be eaten while scared.
+''' The ghosts chase the player and can be eaten while scared.
 ''' </summary>
 Public Class GhostTests
     Inherits GameTest

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 9: clearing a level, and the mazes it builds.
+''' Clearing a level, and the mazes it builds.
 ''' </summary>
 Public Class LevelTests
     Inherits GameTest

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 13 to 16: the help boxes, Exit, the demo limit and the pause on losing focus.
+''' The help boxes, Exit, the demo limit and the pause on losing focus.
 ''' </summary>
 Public Class MenuTests
     Inherits GameTest

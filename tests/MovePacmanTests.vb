@@ -1,6 +1,6 @@
 ''' <summary>
-''' Jobs 3 and 4: steering, moving and eating, through MovePacman in a new level-1 game. The
-''' player starts at (224, 376), between cells 13 and 14 of row 23, heading right.
+''' Steering, moving and eating, through MovePacman in a new level-1 game. The player starts at
+''' (224, 376), between cells 13 and 14 of row 23, heading right.
 ''' </summary>
 Public Class MovePacmanTests
     Inherits GameTest

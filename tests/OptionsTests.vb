@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 10, 11 and 12: the difficulty, sound and volume options, each saved in the settings file.
+''' The difficulty, sound and volume options, each saved in the settings file.
 ''' </summary>
 Public Class OptionsTests
     Inherits GameTest

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 1: the start.
+''' The start: the default settings file and the saved high score.
 ''' </summary>
 Public Class StartTests
     Inherits GameTest
