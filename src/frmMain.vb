@@ -1335,8 +1335,6 @@ Public Class frmMain
     ''' per life.
     ''' </summary>
     Public Sub CheckCollisions()
-        Dim Ni As Boolean = True
-
         Me.TargetX = Me.Pacman.PosX
         Me.TargetY = Me.Pacman.PosY
 
@@ -1354,12 +1352,12 @@ Public Class frmMain
                     Me.AddScore(Me.GhostEat(Me.Pacman.GhostsEaten))
 
                     ' The popup position uses the same scale as DrawSprites: 0.46 in portrait and
-                    ' 0.373 in landscape. Ni is True, so its Case matches landscape.
+                    ' 0.373 in landscape.
                     Select Case Me.Display.Landscape
                         Case False
                             Me.ScoreSprites(g).x = CInt(Me.Ghost(g).PosX * 0.46)
                             Me.ScoreSprites(g).y = CInt(Me.Ghost(g).PosY * 0.46 - 5)
-                        Case Ni
+                        Case True
                             Me.ScoreSprites(g).x = CInt(Me.Ghost(g).PosX * 0.373)
                             Me.ScoreSprites(g).y = CInt(Me.Ghost(g).PosY * 0.373 - 4)
                     End Select
