@@ -1280,51 +1280,45 @@ Public Class frmMain
         flgDown = False
         flgRight = True
 
-        Dim g4, g1, g3, g2 As Int32
-
-        g1 = 1
-        Me.Ghost(g1).PosX = 224
-        Me.Ghost(g1).PosY = 184
+        Me.Ghost(1).PosX = 224
+        Me.Ghost(1).PosY = 184
         ' 2 + Rnd() rounds to 2 or 3 in the Integer, so the ghost goes left or right at random.
-        Me.Ghost(g1).Direction = 2 + Rnd()
-        Me.Ghost(g1).Offset = 8
-        Me.Ghost(g1).Speed = Me.Game.Speed
-        Me.Ghost(g1).OutOfHouse = False
-        Me.Ghost(g1).Eaten = False
-        Me.Ghost(g1).ScaredTime = 0
+        Me.Ghost(1).Direction = 2 + Rnd()
+        Me.Ghost(1).Offset = 8
+        Me.Ghost(1).Speed = Me.Game.Speed
+        Me.Ghost(1).OutOfHouse = False
+        Me.Ghost(1).Eaten = False
+        Me.Ghost(1).ScaredTime = 0
 
-        g2 = 2
-        Me.Ghost(g2).PosX = 192
-        Me.Ghost(g2).PosY = 224
-        Me.Ghost(g2).Direction = 0
-        Me.Ghost(g2).Offset = 8
-        Me.Ghost(g2).OutOfHouse = False
-        Me.Ghost(g2).Eaten = False
-        Me.Ghost(g2).ExitCount = -1
-        Me.Ghost(g2).Speed = Me.Game.Speed
-        Me.Ghost(g2).ScaredTime = 0
+        Me.Ghost(2).PosX = 192
+        Me.Ghost(2).PosY = 224
+        Me.Ghost(2).Direction = 0
+        Me.Ghost(2).Offset = 8
+        Me.Ghost(2).OutOfHouse = False
+        Me.Ghost(2).Eaten = False
+        Me.Ghost(2).ExitCount = -1
+        Me.Ghost(2).Speed = Me.Game.Speed
+        Me.Ghost(2).ScaredTime = 0
 
-        g3 = 3
-        Me.Ghost(g3).PosX = 224
-        Me.Ghost(g3).PosY = 240
-        Me.Ghost(g3).Direction = 1
-        Me.Ghost(g3).Offset = 8
-        Me.Ghost(g3).OutOfHouse = False
-        Me.Ghost(g3).Eaten = False
-        Me.Ghost(g3).ExitCount = -1
-        Me.Ghost(g3).Speed = Me.Game.Speed
-        Me.Ghost(g3).ScaredTime = 0
+        Me.Ghost(3).PosX = 224
+        Me.Ghost(3).PosY = 240
+        Me.Ghost(3).Direction = 1
+        Me.Ghost(3).Offset = 8
+        Me.Ghost(3).OutOfHouse = False
+        Me.Ghost(3).Eaten = False
+        Me.Ghost(3).ExitCount = -1
+        Me.Ghost(3).Speed = Me.Game.Speed
+        Me.Ghost(3).ScaredTime = 0
 
-        g4 = 4
-        Me.Ghost(g4).PosX = 256
-        Me.Ghost(g4).PosY = 224
-        Me.Ghost(g4).Direction = 0
-        Me.Ghost(g4).Offset = 0
-        Me.Ghost(g4).OutOfHouse = False
-        Me.Ghost(g4).Eaten = False
-        Me.Ghost(g4).ExitCount = -1
-        Me.Ghost(g4).Speed = Me.Game.Speed
-        Me.Ghost(g4).ScaredTime = 0
+        Me.Ghost(4).PosX = 256
+        Me.Ghost(4).PosY = 224
+        Me.Ghost(4).Direction = 0
+        Me.Ghost(4).Offset = 0
+        Me.Ghost(4).OutOfHouse = False
+        Me.Ghost(4).Eaten = False
+        Me.Ghost(4).ExitCount = -1
+        Me.Ghost(4).Speed = Me.Game.Speed
+        Me.Ghost(4).ScaredTime = 0
 
     End Sub
 
