@@ -1239,19 +1239,17 @@ Public Class frmMain
         For Y = 1 To 29
             For X = 1 To 26
                 exits = 0
-                X1 = X
-                Y1 = Y
-                If Not Maze(X1, Y1).Content = -1 Then
-                    If Not Maze(X, Y - 1).Content = -1 Then exits = exits Or 1 : Maze(X1, Y1).CanUp = True
-                    If Not Maze(X, Y + 1).Content = -1 Then exits = exits Or 2 : Maze(X1, Y1).CanDown = True
-                    If Not Maze(X - 1, Y).Content = -1 Then exits = exits Or 4 : Maze(X1, Y1).CanLeft = True
-                    If Not Maze(X + 1, Y).Content = -1 Then exits = exits Or 8 : Maze(X1, Y1).CanRight = True
+                If Not Maze(X, Y).Content = -1 Then
+                    If Not Maze(X, Y - 1).Content = -1 Then exits = exits Or 1 : Maze(X, Y).CanUp = True
+                    If Not Maze(X, Y + 1).Content = -1 Then exits = exits Or 2 : Maze(X, Y).CanDown = True
+                    If Not Maze(X - 1, Y).Content = -1 Then exits = exits Or 4 : Maze(X, Y).CanLeft = True
+                    If Not Maze(X + 1, Y).Content = -1 Then exits = exits Or 8 : Maze(X, Y).CanRight = True
                     ' The exits bits are 1 up, 2 down, 4 left and 8 right. Values 0..4, 8 and 12
                     ' are dead ends or straight runs (3 is up-down, 12 is left-right). Every
                     ' corner, T or crossing counts as a junction; for example, up plus right is 9.
                     If exits < 5 Or exits = 8 Or exits = 12 Then
-                        Maze(X1, Y1).Junction = False
-                    Else : Maze(X1, Y1).Junction = True
+                        Maze(X, Y).Junction = False
+                    Else : Maze(X, Y).Junction = True
                     End If
                 End If
             Next
