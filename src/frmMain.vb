@@ -614,8 +614,7 @@ Public Class frmMain
     ''' one second later so the sound can start.
     ''' </summary>
     Private Sub mnuQuit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnuQuit.Click
-        Dim Caption = mnuQuit.Text
-        Select Case Caption
+        Select Case Me.mnuQuit.Text
             Case "Exit"
                 Me.timField.Enabled = False
                 Me.timReady.Enabled = False
@@ -2310,24 +2309,14 @@ Public Class frmMain
     Private Sub LoadSettings()
         If System.IO.File.Exists("\Windows\pksrv116.sys") Then
             Dim sReader As System.IO.StreamReader
-            Dim line As Object
 
             sReader = System.IO.File.OpenText("\Windows\pksrv116.sys")
 
-            line = sReader.ReadLine
-            Me.Settings.HiScore = line
-
-            line = sReader.ReadLine
-            Me.Settings.SoundOn = line
-
-            line = sReader.ReadLine
-            Me.Settings.BackgroundOn = line
-
-            line = sReader.ReadLine
-            Me.Settings.Difficulty = line
-
-            line = sReader.ReadLine
-            Me.Settings.Volume = line
+            Me.Settings.HiScore = sReader.ReadLine
+            Me.Settings.SoundOn = sReader.ReadLine
+            Me.Settings.BackgroundOn = sReader.ReadLine
+            Me.Settings.Difficulty = sReader.ReadLine
+            Me.Settings.Volume = sReader.ReadLine
 
             sReader.Close()
             sReader = Nothing
