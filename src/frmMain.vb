@@ -2341,14 +2341,14 @@ Public Class frmMain
                         Select Case Me.Maze(x, y).Content
                             Case 1
                                 If Me.Display.Landscape Then
-                                    .DrawImage(Me.bmpDot, CInt(3 + x * 6), CInt(3 + y * 6))
+                                    .DrawImage(Me.bmpDot, 3 + x * 6, 3 + y * 6)
                                 Else
                                     .DrawImage(Me.bmpDot, CInt(4 + x * 7.31), CInt(4 + y * 7.31))
                                 End If
 
                             Case 2
                                 If Me.Display.Landscape Then
-                                    .DrawImage(Me.bmpPowerUp, CInt(-2 + x * 6), CInt(-2 + y * 6))
+                                    .DrawImage(Me.bmpPowerUp, -2 + x * 6, -2 + y * 6)
                                 Else
                                     .DrawImage(Me.bmpPowerUp, CInt(-1 + x * 7.33), CInt(-1 + y * 7.33))
                                 End If
