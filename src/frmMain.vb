@@ -82,8 +82,7 @@ Public Class frmMain
     Private DistX As Int32
     Private DistY As Int32
     ''' <summary>
-    ''' Values match MazeCell.Content. BuildMaze and DrawBackground use the literal numbers, so both
-    ''' must change together with this enum.
+    ''' The values of MazeCell.Content.
     ''' </summary>
     Enum Pac
         Wall = -1
@@ -980,16 +979,16 @@ Public Class frmMain
             X = Me.Pacman.PosX \ 16
             Y = Me.Pacman.PosY \ 16
             Select Case Me.Maze(X, Y).Content
-                Case 1
-                    Me.Maze(X, Y).Content = 0
+                Case Pac.Pill
+                    Me.Maze(X, Y).Content = Pac.Empty
                     Me.DotsEaten = Me.DotsEaten + 1
                     Me.AddScore(10)
                     If Me.Audio.SoundOn Then
                         Me.Speaker1.playSound(Me.sfxEatPill)
                     End If
                     Me.DrawBackground()
-                Case 2
-                    Me.Maze(X, Y).Content = 0
+                Case Pac.PowerPill
+                    Me.Maze(X, Y).Content = Pac.Empty
                     Me.DotsEaten = Me.DotsEaten + 1
                     Me.AddScore(50)
                     ' 200 ticks of fright, the last 60 of them blinking (see MoveGhosts).
@@ -1224,11 +1223,11 @@ Public Class frmMain
             For X1 = 0 To 27
                 Select Case Mid(rows(Y1), X1 + 1, 1)
                     Case "W"
-                        Me.Maze(X1, Y1).Content = -1
+                        Me.Maze(X1, Y1).Content = Pac.Wall
                     Case "."
-                        Me.Maze(X1, Y1).Content = 1
+                        Me.Maze(X1, Y1).Content = Pac.Pill
                     Case "o"
-                        Me.Maze(X1, Y1).Content = 2
+                        Me.Maze(X1, Y1).Content = Pac.PowerPill
                 End Select
             Next
         Next
@@ -1238,11 +1237,11 @@ Public Class frmMain
         For Y = 1 To 29
             For X = 1 To 26
                 exits = 0
-                If Not Maze(X, Y).Content = -1 Then
-                    If Not Maze(X, Y - 1).Content = -1 Then exits = exits Or 1 : Maze(X, Y).CanUp = True
-                    If Not Maze(X, Y + 1).Content = -1 Then exits = exits Or 2 : Maze(X, Y).CanDown = True
-                    If Not Maze(X - 1, Y).Content = -1 Then exits = exits Or 4 : Maze(X, Y).CanLeft = True
-                    If Not Maze(X + 1, Y).Content = -1 Then exits = exits Or 8 : Maze(X, Y).CanRight = True
+                If Not Maze(X, Y).Content = Pac.Wall Then
+                    If Not Maze(X, Y - 1).Content = Pac.Wall Then exits = exits Or 1 : Maze(X, Y).CanUp = True
+                    If Not Maze(X, Y + 1).Content = Pac.Wall Then exits = exits Or 2 : Maze(X, Y).CanDown = True
+                    If Not Maze(X - 1, Y).Content = Pac.Wall Then exits = exits Or 4 : Maze(X, Y).CanLeft = True
+                    If Not Maze(X + 1, Y).Content = Pac.Wall Then exits = exits Or 8 : Maze(X, Y).CanRight = True
                     ' The exits bits are 1 up, 2 down, 4 left and 8 right. Values 0..4, 8 and 12
                     ' are dead ends or straight runs (3 is up-down, 12 is left-right). Every
                     ' corner, T or crossing counts as a junction; for example, up plus right is 9.
@@ -2231,14 +2230,14 @@ Public Class frmMain
         Dim y, x As Int32, dotIndex As Int32
         For y = 1 To 29
             For x = 1 To 26
-                If Me.Maze(x, y).Content = 1 Then
+                If Me.Maze(x, y).Content = Pac.Pill Then
                     Dots(dotIndex).X = CInt(x * 16 * 0.46)
                     Dots(dotIndex).Y = CInt(y * 16 * 0.46)
                     Dots(dotIndex).ImageIndex = 0
                     Dots(dotIndex).Visible = True
                     dotIndex = dotIndex + 1
                 End If
-                If Me.Maze(x, y).Content = 2 Then
+                If Me.Maze(x, y).Content = Pac.PowerPill Then
                     Dots(dotIndex).X = CInt(x * 16 * 0.46)
                     Dots(dotIndex).Y = CInt(y * 16 * 0.46)
                     Dots(dotIndex).ImageIndex = 1
@@ -2339,14 +2338,14 @@ Public Class frmMain
                 For x = 1 To 26
                     For y = 1 To 31
                         Select Case Me.Maze(x, y).Content
-                            Case 1
+                            Case Pac.Pill
                                 If Me.Display.Landscape Then
                                     .DrawImage(Me.bmpDot, 3 + x * 6, 3 + y * 6)
                                 Else
                                     .DrawImage(Me.bmpDot, CInt(4 + x * 7.31), CInt(4 + y * 7.31))
                                 End If
 
-                            Case 2
+                            Case Pac.PowerPill
                                 If Me.Display.Landscape Then
                                     .DrawImage(Me.bmpPowerUp, -2 + x * 6, -2 + y * 6)
                                 Else
