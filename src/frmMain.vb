@@ -697,8 +697,8 @@ Public Class frmMain
                         Me.TargetX = Me.Pacman.PosX \ 16
                         Me.TargetY = Me.Pacman.PosY \ 16
                     Else
-                        Me.TargetX = CInt(CLng(Rnd() * 416) \ 16)
-                        Me.TargetY = CInt(CLng(Rnd() * 416) \ 16)
+                        Me.TargetX = Rnd() * 416 \ 16
+                        Me.TargetY = Rnd() * 416 \ 16
                     End If
 
                     ' The fruit window (ticks 601 to 1199) is only checked here. The flag
@@ -1979,7 +1979,7 @@ Public Class frmMain
     ''' orientation change updates Display but not the field.
     ''' </summary>
     Private Sub frmMain_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Resize
-        Me.AppPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase.ToString)
+        Me.AppPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
 
         If System.Windows.Forms.Screen.PrimaryScreen.Bounds.Width > System.Windows.Forms.Screen.PrimaryScreen.Bounds.Height Then
             Display.Landscape = True
@@ -2856,7 +2856,7 @@ Public Class frmMain
                              uiDigitalDeviceID)
 
 
-            Me.AppPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase.ToString)
+            Me.AppPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase)
             strFileName = Me.AppPath & "/EatPill.wav"
             Me.sfxEatPill.load(strFileName, uiChannelsPerSample)
             strFileName = Me.AppPath & "/killed.wav"
